@@ -7,7 +7,6 @@ Imports Agilent.LWD.Ag86038x.InstrumentObjects
 'RCFactoryTLS
 <Serializable(), _
  ComponentModel.EditorBrowsableAttribute(ComponentModel.EditorBrowsableState.Never), _
- Runtime.InteropServices.ClassInterface(Runtime.InteropServices.ClassInterfaceType.None), _
  Microsoft.VisualBasic.ComClass(RCFactoryTLS.ClassId, RCFactoryTLS.InterfaceId, RCFactoryTLS.EventsId) _
 > Public Class RCFactoryTLS
     Inherits MarshalByRefObject

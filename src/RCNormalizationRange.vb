@@ -6,7 +6,6 @@ Imports Agilent.LWD.Ag86038x.InstrumentObjects
 
 'RCNormalizationSwept
 <Serializable(), _
-Runtime.InteropServices.ClassInterface(Runtime.InteropServices.ClassInterfaceType.None), _
 ComponentModel.EditorBrowsableAttribute(ComponentModel.EditorBrowsableState.Never), _
 Microsoft.VisualBasic.ComClass(RCNormalizationSwept.ClassId, RCNormalizationSwept.InterfaceId, RCNormalizationSwept.EventsId) _
 > Public Class RCNormalizationSwept
@@ -56,7 +55,6 @@ End Class
 
 'RCNormalizationStepped
 <Serializable(), _
-Runtime.InteropServices.ClassInterface(Runtime.InteropServices.ClassInterfaceType.None), _
 ComponentModel.EditorBrowsableAttribute(ComponentModel.EditorBrowsableState.Never), _
 Microsoft.VisualBasic.ComClass(RCNormalizationStepped.ClassId, RCNormalizationStepped.InterfaceId, RCNormalizationStepped.EventsId) _
 > Public Class RCNormalizationStepped
@@ -115,7 +113,6 @@ End Class
 
 'RCNormalizationRange
 <Serializable(), _
-Runtime.InteropServices.ClassInterface(Runtime.InteropServices.ClassInterfaceType.None), _
 ComponentModel.EditorBrowsableAttribute(ComponentModel.EditorBrowsableState.Never), _
 Microsoft.VisualBasic.ComClass(RCNormalizationRange.ClassId, RCNormalizationRange.InterfaceId, RCNormalizationRange.EventsId) _
 > Public Class RCNormalizationRange

@@ -5,7 +5,6 @@ Imports Agilent.LWD.Ag86038x.InstrumentObjects
 
 'RCResolutionSwept
 <Serializable(), _
- Runtime.InteropServices.ClassInterface(Runtime.InteropServices.ClassInterfaceType.None), _
  ComponentModel.EditorBrowsableAttribute(ComponentModel.EditorBrowsableState.Never), _
  Microsoft.VisualBasic.ComClass(RCResolutionSwept.ClassId, RCResolutionSwept.InterfaceId, RCResolutionSwept.EventsId) _
 > Public Class RCResolutionSwept
@@ -69,7 +68,6 @@ End Class
 'RCResolutionStepped
 <Serializable(), _
  ComponentModel.EditorBrowsableAttribute(ComponentModel.EditorBrowsableState.Never), _
- Runtime.InteropServices.ClassInterface(Runtime.InteropServices.ClassInterfaceType.None), _
  Microsoft.VisualBasic.ComClass(RCResolutionStepped.ClassId, RCResolutionStepped.InterfaceId, RCResolutionStepped.EventsId) _
 > Public Class RCResolutionStepped
 	Inherits MarshalByRefObject
@@ -157,7 +155,6 @@ End Class
 
 'RCResolution
 <Serializable(), _
- Runtime.InteropServices.ClassInterface(Runtime.InteropServices.ClassInterfaceType.None), _
  ComponentModel.EditorBrowsableAttribute(ComponentModel.EditorBrowsableState.Never), _
  Microsoft.VisualBasic.ComClass(RCResolution.ClassId, RCResolution.InterfaceId, RCResolution.EventsId) _
 > Public Class RCResolution

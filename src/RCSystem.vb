@@ -6,7 +6,6 @@ Imports Agilent.LWD.Ag86038x.InstrumentObjects
 
 'RCSystem - System Class
 <Serializable(), _
-Runtime.InteropServices.ClassInterface(Runtime.InteropServices.ClassInterfaceType.None), _
 ComponentModel.EditorBrowsable(ComponentModel.EditorBrowsableState.Never), _
 Microsoft.VisualBasic.ComClass(RCSystem.ClassId, RCSystem.InterfaceId, RCSystem.EventsId) _
 > Public Class RCSystem
@@ -83,7 +82,6 @@ End Class
 
 'RCIdentity
 <Serializable(), _
-Runtime.InteropServices.ClassInterface(Runtime.InteropServices.ClassInterfaceType.None), _
 ComponentModel.EditorBrowsableAttribute(ComponentModel.EditorBrowsableState.Never), _
 Microsoft.VisualBasic.ComClass(RCIdentity.ClassId, RCIdentity.InterfaceId, RCIdentity.EventsId) _
 > _

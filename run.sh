@@ -12,7 +12,10 @@ if [ "${RUN_IN_NAMESPACE:-}" != 1 ]; then
   done
   exec unshare -n env RUN_IN_NAMESPACE=1 bash "$0" "$@"
 fi
-ip link set lo up
+if [ -z "${DISPLAY:-}" ]; then
+  ip link set lo up
+  exec xvfb-run -a bash "$0" "$@"
+fi
 
 start_server() {
   log=$(mktemp)
@@ -28,10 +31,10 @@ start_server() {
 
 if [ "$what" = example ]; then
   start_server
-  xvfb-run -a mono example/bin/Debug/net48/Example.exe "${2:-localhost}"
+  mono example/bin/Debug/net48/Example.exe "${2:-localhost}"
 else
   # The tests for a machine with no server run before the server starts.
-  xvfb-run -a dotnet test tests/RemoteClient.Tests --no-build --filter "Server=none"
+  dotnet test tests/RemoteClient.Tests --no-build --filter "Server=none"
   start_server
-  xvfb-run -a dotnet test tests/RemoteClient.Tests --no-build --filter "Server!=none"
+  dotnet test tests/RemoteClient.Tests --no-build --filter "Server!=none"
 fi

@@ -27,31 +27,29 @@ Public Class ConnectionTests
     ' J20
     <Fact>
     Public Sub EventsReachTheCreatingThreadBogusOnesAreDroppedAndReconnectKeepsOneHandler()
-        Dim communicator As Communicator = Connected()
-        Try
-            Dim received As New List(Of Boolean)
-            Dim threads As New List(Of Integer)
-            AddHandler communicator.Remoting,
-                Sub(isRemoting)
-                    received.Add(isRemoting)
-                    threads.Add(Thread.CurrentThread.ManagedThreadId)
-                End Sub
+        WithSession(
+            Sub(communicator)
+                Dim received As New List(Of Boolean)
+                Dim threads As New List(Of Integer)
+                AddHandler communicator.Remoting,
+                    Sub(isRemoting)
+                        received.Add(isRemoting)
+                        threads.Add(Thread.CurrentThread.ManagedThreadId)
+                    End Sub
 
-            communicator.RemotingRcvd(False, True)
-            communicator.Display.ToggleRemoteIndicator(True)
-            PumpUntil(Function() received.Count >= 1)
-            Assert.Equal({True}, received)
-            Assert.Equal(Thread.CurrentThread.ManagedThreadId, threads(0))
+                communicator.RemotingRcvd(False, True)
+                communicator.Display.ToggleRemoteIndicator(True)
+                PumpUntil(Function() received.Count >= 1)
+                Assert.Equal({True}, received)
+                Assert.Equal(Thread.CurrentThread.ManagedThreadId, threads(0))
 
-            communicator.ReconnectRcvd(ODARemoting.eRemoteEventTypes.ModRemoting, False)
-            communicator.Display.ToggleRemoteIndicator(False)
-            communicator.Display.ToggleRemoteIndicator(True)
-            PumpUntil(Function() received.Count >= 3)
-            Assert.Equal({True, False, True}, received)
-            Assert.Contains(communicator.Status.StatusLog(), Function(entry) entry.Summary.Contains("reconnect unresponsive event (ModRemoting)"))
-        Finally
-            communicator.Connectivity.TerminateSession()
-        End Try
+                communicator.ReconnectRcvd(ODARemoting.eRemoteEventTypes.ModRemoting, False)
+                communicator.Display.ToggleRemoteIndicator(False)
+                communicator.Display.ToggleRemoteIndicator(True)
+                PumpUntil(Function() received.Count >= 3)
+                Assert.Equal({True, False, True}, received)
+                Assert.Contains(LogSummaries(communicator), Function(summary) summary.Contains("reconnect unresponsive event (ModRemoting)"))
+            End Sub)
     End Sub
 
 End Class

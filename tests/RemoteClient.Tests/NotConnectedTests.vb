@@ -31,6 +31,11 @@ Public Class NotConnectedTests
     End Sub
 
     <Fact>
+    Public Sub SaveTurnsAnyFailureInto5001()
+        AssertRefused(5001, Sub() m_Communicator.File.Save("Run1"))
+    End Sub
+
+    <Fact>
     Public Sub ErrorMessagesSetLastErrorAndErrorFlagEachReadOnce()
         Dim received As New List(Of String)
         AddHandler m_Communicator.NewStatus, Sub(message, messageType) received.Add(message)

@@ -19,6 +19,20 @@ Friend Module Session
         Return communicator
     End Function
 
+    ' Runs a test with a connected Communicator, ending its session afterwards.
+    Sub WithSession(ByVal test As Action(Of Communicator))
+        Dim communicator As Communicator = Connected()
+        Try
+            test(communicator)
+        Finally
+            communicator.Connectivity.TerminateSession()
+        End Try
+    End Sub
+
+    Function LogSummaries(ByVal communicator As Communicator) As List(Of String)
+        Return communicator.Status.StatusLog().Select(Function(entry) entry.Summary).ToList()
+    End Function
+
     ' Pumps this thread's messages, as a COM client's message loop would, until the condition holds.
     Sub PumpUntil(ByVal condition As Func(Of Boolean))
         Dim giveUp As DateTime = DateTime.Now.AddSeconds(20)

@@ -716,11 +716,11 @@ Public Class Communicator
                 Status.LastError = MessageType.ToString() + ": " + Message
                 Status.ErrorFlag = True
 
-            ' An eError message overwrites LastError only when the stored text does not begin
-            ' with "Error". A message already stored with that prefix is kept.
+            ' An eError message overwrites LastError only when the stored text does not come
+            ' from an EventLogError message. An unread message with that prefix is kept.
             Case ODACommon.eEventLogType.eError
 
-                If Status.LastError.StartsWith(EventLogEntryType.Error.ToString()) = False Then
+                If Status.m_LastError.StartsWith(ODACommon.eEventLogType.EventLogError.ToString()) = False Then
                     Status.LastError = MessageType.ToString() + ": " + Message
                     Status.ErrorFlag = True
 

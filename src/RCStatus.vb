@@ -20,7 +20,7 @@ ComClass(RCStatus.ClassId, RCStatus.InterfaceId, RCStatus.EventsId)> Public Clas
     Private m_ErrorFlag As Boolean
     Private m_TriggerComplete As Boolean
     Private m_PresetComplete As Boolean
-    Private m_LastError As String
+    Friend m_LastError As String
     Private m_Communicator As Communicator
 
     ''' <summary>

@@ -60,6 +60,12 @@ Public Class NotConnectedTests
         Assert.Equal({"lamp failed", "fan stopped", "warming up"}, received)
         Assert.Equal("", status.LastError)
         Assert.False(status.ErrorFlag)
+
+        ' An unread logged error is kept when an eError follows it.
+        m_Communicator.NewStatusRcvd("lamp failed", ODACommon.eEventLogType.EventLogError, False)
+        m_Communicator.NewStatusRcvd("fan stopped", ODACommon.eEventLogType.eError, False)
+        PumpUntil(Function() received.Count = 5)
+        Assert.Equal("EventLogError: lamp failed", status.LastError)
     End Sub
 
 End Class

@@ -267,8 +267,9 @@ Public Class RCConnectivity
 
 
     Public Sub New()
-        '' Use same channel to communicate with any server
-        channel = New HttpChannel(0)
+        '' Use same channel to communicate with any server. Unnamed, so each Connectivity can
+        '' register its own beside another's.
+        channel = New HttpChannel(New Collections.Hashtable From {{"name", ""}, {"port", 0}}, Nothing, Nothing)
         ChannelServices.RegisterChannel(channel)
     End Sub
 

@@ -9,6 +9,8 @@ Public Class ConnectionTests
         Dim connectedEvents As New List(Of Boolean)
         AddHandler communicator.Connected, Sub(isConnected) connectedEvents.Add(isConnected)
         Try
+            ' A second Communicator can be made and connected beside the first.
+            Connected().Connectivity.TerminateSession()
             communicator.Connectivity.Connect("localhost")
             PumpUntil(Function() communicator.Connectivity.IsConnected())
             AssertRefused(4002, Sub() communicator.Connectivity.Connect("localhost"))
@@ -20,8 +22,6 @@ Public Class ConnectionTests
         Finally
             communicator.Connectivity.TerminateSession()
         End Try
-        ' The session freed its channel for the next Communicator.
-        Connected().Connectivity.TerminateSession()
     End Sub
 
     ' J20

@@ -1,6 +1,6 @@
 Imports System.Windows.Forms
 
-' Each Communicator registers an http channel, so the tests run one at a time.
+' The tests share one stand-in server, so they run one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Friend Module Session

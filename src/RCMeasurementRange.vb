@@ -51,6 +51,7 @@ ComClass(RCMeasurementRange.ClassId, RCMeasurementRange.InterfaceId, RCMeasureme
     ''' </summary>
     Public Sub ValidStartStop(ByRef Minimum As Double, ByRef Maximum As Double)
         Dim defaultValue As Double
+        m_Communicator.CheckConnected()
         m_Communicator.serviceClassObj.ValidDataCheck(ODACommon.eValidateDataType.StartStop, Minimum, Maximum, defaultValue)
     End Sub
 

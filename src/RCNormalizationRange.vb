@@ -106,6 +106,7 @@ Microsoft.VisualBasic.ComClass(RCNormalizationStepped.ClassId, RCNormalizationSt
   Public Sub ValidIncrement(ByRef Minimum As Double, ByRef Maximum As Double, ByRef DefaultValue As Double)
     ' Sends the same Frequency validation request as RCResolutionStepped.ValidIncrement. No
     ' normalization-specific kind is used.
+    m_Communicator.CheckConnected()
     m_Communicator.serviceClassObj.ValidDataCheck(ODACommon.eValidateDataType.Frequency, Minimum, Maximum, DefaultValue)
   End Sub
 

@@ -123,6 +123,7 @@ End Class
 	''' </remarks>
 	Public Property AutoModulationFrequency() As Boolean
 		Get
+			m_Communicator.CheckConnected()
 			AutoModulationFrequency = CBool(m_Communicator.serviceClassObj.AutoModulationFrequency)
 		End Get
 		Set(ByVal Value As Boolean)
@@ -142,6 +143,7 @@ End Class
 	Public Sub ValidIncrement(ByRef Minimum As Double, ByRef Maximum As Double, ByRef DefaultValue As Double)
 		' The service fills the three ByRef arguments directly. No unit scaling is applied, unlike
 		' ValidRFModulationFrequency.
+		m_Communicator.CheckConnected()
 		m_Communicator.serviceClassObj.ValidDataCheck(ODACommon.eValidateDataType.Frequency, Minimum, Maximum, DefaultValue)
 	End Sub
 	
@@ -149,6 +151,7 @@ End Class
 		' Receives the service's default value, which is discarded, so callers get only the
 		' bounds.
 		Dim parm As Integer
+		m_Communicator.CheckConnected()
 		m_Communicator.serviceClassObj.ValidDataCheck(ODACommon.eValidateDataType.Data, Minimum, Maximum, parm)
 	End Sub
 End Class

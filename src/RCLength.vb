@@ -1,7 +1,7 @@
 Option Strict On
 Option Explicit On 
 Imports System.Runtime.InteropServices
-Imports Agilent.RALVITRA.Ag86038x.InstrumentObjects
+Imports Agilent.LWD.Solnono.InstrumentObjects
 
 ''' <summary>
 ''' This wraps the length settings. Every setter needs an idle instrument, while getters only need a

@@ -1,7 +1,7 @@
 Option Strict On
 Option Explicit On 
 Imports System.Runtime.InteropServices
-Imports Agilent.RALVITRA.Ag86038x.InstrumentObjects
+Imports Agilent.LWD.Solnono.InstrumentObjects
 
 <Serializable(), _
 System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never), _

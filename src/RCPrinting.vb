@@ -1,7 +1,7 @@
 Option Strict On
 Option Explicit On 
 Imports System.Runtime.InteropServices
-Imports Agilent.RALVITRA.Ag86038x.InstrumentObjects
+Imports Agilent.LWD.Solnono.InstrumentObjects
 
 ''' <summary>
 ''' This exposes printing of the instrument screen to COM and remoting clients. SetParent must run

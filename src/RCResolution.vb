@@ -1,7 +1,7 @@
 Option Explicit On 
 
-Imports Agilent.LWD.Ag86038x
-Imports Agilent.LWD.Ag86038x.InstrumentObjects
+Imports Agilent.LWD.Solnono
+Imports Agilent.LWD.Solnono.InstrumentObjects
 
 'RCResolutionSwept
 <Serializable(), _

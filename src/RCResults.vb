@@ -1,6 +1,6 @@
 Option Explicit On 
 
-Imports Agilent.RALVITRA.Ag86038x.InstrumentObjects
+Imports Agilent.LWD.Solnono.InstrumentObjects
 
 <Serializable(), _
 System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Never), _

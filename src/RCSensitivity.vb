@@ -1,6 +1,6 @@
 Option Explicit On 
 Imports System.Runtime.InteropServices
-Imports Agilent.RALVITRA.Ag86038x.InstrumentObjects
+Imports Agilent.LWD.Solnono.InstrumentObjects
 
 ''' <summary>
 ''' This wraps the receiver sensitivity settings. Every setter needs an idle instrument, while

@@ -1,7 +1,7 @@
 Option Strict On
 Option Explicit On 
 Imports System.Runtime.InteropServices
-Imports Agilent.RALVITRA.Ag86038x.InstrumentObjects
+Imports Agilent.LWD.Solnono.InstrumentObjects
 
 ''' <summary>
 ''' Unlike the other wrappers, the error and completion flags live in this object and need no

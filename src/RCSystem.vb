@@ -1,8 +1,8 @@
 Option Strict On
 Option Explicit On 
 
-Imports Agilent.LWD.Ag86038x
-Imports Agilent.LWD.Ag86038x.InstrumentObjects
+Imports Agilent.LWD.Solnono
+Imports Agilent.LWD.Solnono.InstrumentObjects
 
 'RCSystem - System Class
 <Serializable(), _

@@ -41,20 +41,17 @@ Public Class RCFile
         Try
             m_Communicator.CheckConnected()
             m_Communicator.CheckInstrumentIdle()
-            Dim str As String = filename
-            str = str.ToLower
             ' The extension is compared case-insensitively on a lowered copy while the caller's
             ' casing is kept. For example, "Run1" is sent as "Run1.oda", and "RUN1.ODA" is sent
             ' unchanged.
-            If Not str.EndsWith(".oda") Then
+            If Not filename.ToLower.EndsWith(".oda") Then
                 filename = filename & ".oda"
             End If
             m_Communicator.serviceClassObj.SaveNotify(filename)
         Catch ex As Exception
             ' Every failure in this block becomes error 5001 naming the filename, including a
             ' failed connection or busy check, so the original cause is not passed on.
-            Dim myEx As New RemoteClient_Exception(5001, "Save failed for " & filename & ". Check to make sure the filename and directory are valid.")
-            Throw myEx
+            Throw New RemoteClient_Exception(5001, "Save failed for " & filename & ". Check to make sure the filename and directory are valid.")
         End Try
     End Sub 'Save
 
@@ -115,8 +112,7 @@ Public Class RCDisplay
         ' Only graphs 0 to 3 are accepted. The range is checked locally, so -1 or 4 raises 4000
         ' without any remote call.
         If graphNumber < 0 Or graphNumber > 3 Then
-            Dim myEx As New RemoteClient_Exception(4000, "Remote: Invalid graph number. Only numbers 0-3 are valid.")
-            Throw myEx
+            Throw New RemoteClient_Exception(4000, "Remote: Invalid graph number. Only numbers 0-3 are valid.")
         End If
         m_Communicator.serviceClassObj.DefineTraceNotify(graphNumber, trace, port, measurementType)
     End Sub
@@ -194,7 +190,6 @@ Public Class RCConnectivity
     End Sub 'TerminateSession
 
     Public Function IsConnected() As Boolean
-        Dim myCanTrue As Boolean = True
         Dim hasGoodConnection As Boolean = False
         'Is the RC attached?
 
@@ -202,7 +197,7 @@ Public Class RCConnectivity
             If Not m_Communicator.serviceClassObj Is Nothing Then
                 ' A connection counts only when the server object reports Connected and the local
                 ' status flag is also set. Either one alone is not enough.
-                If ((m_Communicator.serviceClassObj.Connected = myCanTrue) And (m_Communicator.RCConnectedStatus = myCanTrue)) Then
+                If ((m_Communicator.serviceClassObj.Connected = True) And (m_Communicator.RCConnectedStatus = True)) Then
                     hasGoodConnection = True
                 End If
             End If
@@ -214,17 +209,15 @@ Public Class RCConnectivity
     End Function 'IsConnected
 
     Public Sub Connect(ByVal serverMachineName As String)
-        Dim myCanTrue As Boolean = True
-
         ' Check to see if RC is already hooked up...
-        If IsConnected() = myCanTrue Then
+        If IsConnected() = True Then
             Throw New RemoteClient_Exception(4002, "Already connected to a server.")
         End If
 
         Dim remoteObjType As System.Type = GetType(RemoteControl)
         ' The URL is derived from the machine name by the remoting helper. The rest of Connect
         ' talks to the server only through this string.
-        Dim serverName As String = CStr(m_InstRemoteObjects.RemoteServerUrl(serverMachineName))
+        Dim serverName As String = m_InstRemoteObjects.RemoteServerUrl(serverMachineName)
 
         Try
             Dim clientWK As Runtime.Remoting.WellKnownClientTypeEntry = _
@@ -387,17 +380,13 @@ Friend Class RemoteClient_Exception
     ''' </summary>
     Public Overrides ReadOnly Property Message() As String
         Get
-            Dim tempMessage As String
-            tempMessage = m_Message
-            Return tempMessage
+            Return m_Message
         End Get
     End Property
 
     Public ReadOnly Property Number() As Integer
         Get
-            Dim tempNumber As Integer
-            tempNumber = m_Number
-            Return tempNumber
+            Return m_Number
         End Get
     End Property
 End Class

@@ -124,7 +124,7 @@ End Class
 	Public Property AutoModulationFrequency() As Boolean
 		Get
 			m_Communicator.CheckConnected()
-			AutoModulationFrequency = CBool(m_Communicator.serviceClassObj.AutoModulationFrequency)
+			AutoModulationFrequency = m_Communicator.serviceClassObj.AutoModulationFrequency
 		End Get
 		Set(ByVal Value As Boolean)
 			m_Communicator.CheckConnected()

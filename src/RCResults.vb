@@ -49,7 +49,7 @@ ComClass(RCResults.ClassId, RCResults.InterfaceId, RCResults.EventsId)> Public C
     Public ReadOnly Property Increment() As Double
         Get
             m_Communicator.CheckConnected()
-            Return CDbl(m_Communicator.serviceClassObj.GetXIncrement())
+            Return m_Communicator.serviceClassObj.GetXIncrement()
         End Get
     End Property
 
@@ -63,7 +63,6 @@ ComClass(RCResults.ClassId, RCResults.InterfaceId, RCResults.EventsId)> Public C
     ''' NaN. A NaN at index 0 leaves an empty array, and NaN at index 3 of 5 values leaves 3.
     ''' </summary>
     Public Function YData(ByVal measurementType As ODACommon.eMeasurementType, ByVal PortNum As ODACommon.eODAPort) As Double()
-        Dim checkNaN As Boolean = True
         m_Communicator.CheckConnected()
         Dim data() As Double = m_Communicator.serviceClassObj.GetDataForGraph(measurementType, PortNum)
         If data Is Nothing Then
@@ -71,7 +70,7 @@ ComClass(RCResults.ClassId, RCResults.InterfaceId, RCResults.EventsId)> Public C
         Else
             Dim index As Integer
             For index = 0 To data.GetUpperBound(0)
-                If Double.IsNaN(data(index)) = checkNaN Then
+                If Double.IsNaN(data(index)) Then
                     ReDim Preserve data(index - 1)
                     Exit For
                 End If

@@ -82,7 +82,7 @@ ComClass(RCStatus.ClassId, RCStatus.InterfaceId, RCStatus.EventsId)> Public Clas
     Public ReadOnly Property InstrumentState() As ODACommon.eInstrumentStatus
         Get
             m_Communicator.CheckConnected()
-            Return CType(m_Communicator.serviceClassObj.InstrumentState, ODACommon.eInstrumentStatus)
+            Return m_Communicator.serviceClassObj.InstrumentState
         End Get
     End Property
 

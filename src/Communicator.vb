@@ -362,9 +362,9 @@ Public Class Communicator
         Dim objargs() As Object
         ' Plain Integer-to-enum assignment without a range check. A number outside the enum is
         ' forwarded as an undefined enum value.
-        Dim eMeasurementType As enumTestType = eTestType
+        Dim testType As enumTestType = eTestType
         progress = eProgress
-        Dim eActivityMode As enumAcquisitionMode = eTriggerMode
+        Dim acquisitionMode As enumAcquisitionMode = eTriggerMode
 
 
         If CheckWindowStatus() = True Then
@@ -372,8 +372,8 @@ Public Class Communicator
             ' 2, one per delegate parameter.
             ReDim objargs(2)
             objargs(0) = progress
-            objargs(1) = eMeasurementType
-            objargs(2) = eActivityMode
+            objargs(1) = testType
+            objargs(2) = acquisitionMode
             ' BeginInvoke returns without waiting, so SweepProgress is raised later on the
             ' thread that owns m_winControl. The objargs order must match the
             ' SweepProgressDelegate parameter order (progress, test type, acquisition mode),
@@ -382,7 +382,7 @@ Public Class Communicator
         Else
             ' With no window handle, the event is raised on the remoting callback thread, so
             ' subscribers cannot assume they are on their UI thread.
-            SweepProgressFwd(progress, eMeasurementType, eActivityMode)
+            SweepProgressFwd(progress, testType, acquisitionMode)
         End If
     End Sub
 
@@ -484,18 +484,18 @@ Public Class Communicator
 
         If BogusEvent = True Then Exit Sub
         Dim progress As ODACommon.enumStatus
-        Dim eActivityMode As ODACommon.enumAcquisitionMode
+        Dim acquisitionMode As ODACommon.enumAcquisitionMode
         Dim objargs() As Object
         progress = eProgress
-        eActivityMode = eTriggerMode
+        acquisitionMode = eTriggerMode
 
         If CheckWindowStatus() = True Then
             ReDim objargs(1)
             objargs(0) = progress
-            objargs(1) = eActivityMode
+            objargs(1) = acquisitionMode
             m_winControl.BeginInvoke(New TriggerProgressDelegate(AddressOf Me.TriggerProgressFwd), objargs)
         Else
-            TriggerProgressFwd(progress, eActivityMode)
+            TriggerProgressFwd(progress, acquisitionMode)
         End If
     End Sub
     Private Sub TriggerProgressFwd(ByVal progress As ODACommon.enumStatus, ByVal eTriggerMode As ODACommon.enumAcquisitionMode)
@@ -635,10 +635,10 @@ Public Class Communicator
     ''' </summary>
     <EditorBrowsableAttribute(EditorBrowsableState.Never)> Sub ReconnectRcvd(ByVal eventType As Integer, ByVal BogusEvent As Boolean)
         Try
-            Dim event1 As eRemoteEventTypes = eventType
+            Dim remoteEvent As eRemoteEventTypes = eventType
             ' Each branch removes the handler before adding it again, so the named event ends
             ' with this handler attached and is not subscribed a second time.
-            Select Case event1
+            Select Case remoteEvent
                 'disconnect then connect events
                 Case eRemoteEventTypes.ModConnected
                     RemoveHandler Me.serviceClassObj.ConnectedEvt, AddressOf Me.ConnectedStatusRcvd
@@ -680,7 +680,7 @@ Public Class Communicator
 
             ' This log message is sent even when eventType matches none of the cases above, in
             ' which case no handler was touched.
-            serviceClassObj.SendMsgToODA("RemoteClient attempting to reconnect unresponsive event (" + event1.ToString + ").", "One of the RemoteClients events was unresponsive. The event was reconnected.", EventLogEntryType.Information)
+            serviceClassObj.SendMsgToODA("RemoteClient attempting to reconnect unresponsive event (" + remoteEvent.ToString + ").", "One of the RemoteClients events was unresponsive. The event was reconnected.", EventLogEntryType.Information)
 
         Catch ex As Exception
             ' Any failure in this method, including the log call, surfaces as code 4000, with

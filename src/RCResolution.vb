@@ -150,9 +150,9 @@ End Class
 	Public Sub ValidTracePoints(ByRef Minimum As Integer, ByRef Maximum As Integer)
 		' Receives the service's default value, which is discarded, so callers get only the
 		' bounds.
-		Dim parm As Integer
+		Dim DefaultValue As Integer
 		m_Communicator.CheckConnected()
-		m_Communicator.serviceClassObj.ValidDataCheck(ODACommon.eValidateDataType.Data, Minimum, Maximum, parm)
+		m_Communicator.serviceClassObj.ValidDataCheck(ODACommon.eValidateDataType.Data, Minimum, Maximum, DefaultValue)
 	End Sub
 End Class
 
@@ -227,16 +227,16 @@ End Class
   Public Sub ValidRFModulationFrequency(ByRef Minimum As Double, ByRef Maximum As Double, ByRef DefaultValue As Double)
     ' The service reports in Hz into these locals. Whatever the caller passed in Minimum, Maximum
     ' and DefaultValue is ignored.
-    Dim ByHzValue As Double
+    Dim MinHzValue As Double
     Dim MaxHzValue As Double
     Dim DefaultHzValue As Double
 
     m_Communicator.CheckConnected()
-    m_Communicator.serviceClassObj.ValidDataCheck(ODACommon.eValidateDataType.RFModSetting, ByHzValue, MaxHzValue, DefaultHzValue)
+    m_Communicator.serviceClassObj.ValidDataCheck(ODACommon.eValidateDataType.RFModSetting, MinHzValue, MaxHzValue, DefaultHzValue)
 
     ' All three are scaled to MHz to match RFModulationFrequency. For example, a maximum of
     ' 3,000,000 Hz is returned as 3.
-    Minimum = ByHzValue / 1000000
+    Minimum = MinHzValue / 1000000
     Maximum = MaxHzValue / 1000000
     DefaultValue = DefaultHzValue / 1000000
   End Sub

@@ -2,7 +2,6 @@ Imports System.Threading
 
 Public Class ConnectionTests
 
-    ' J1
     <Fact>
     Public Sub ConnectCheckDisconnectAndEndTheSession()
         Dim communicator As New Communicator()
@@ -24,7 +23,6 @@ Public Class ConnectionTests
         End Try
     End Sub
 
-    ' J20
     <Fact>
     Public Sub EventsReachTheCreatingThreadBogusOnesAreDroppedAndReconnectKeepsOneHandler()
         WithSession(

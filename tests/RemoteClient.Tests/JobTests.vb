@@ -1,7 +1,6 @@
-' J2 to J19 of JOBS.md, each through a Communicator connected to the stand-in server.
+' The library's jobs, each through a Communicator connected to the stand-in server.
 Public Class JobTests
 
-    ' J2
     <Fact>
     Public Sub MeasureASweepAndFollowIt()
         WithSession(
@@ -28,7 +27,7 @@ Public Class JobTests
             End Sub)
     End Sub
 
-    ' J3, with the rule that a busy instrument refuses settings (4005) but still takes Abort.
+    ' Also covers the rule that a busy instrument refuses settings (4005) but still takes Abort.
     <Fact>
     Public Sub AbortARunningMeasurement()
         WithSession(
@@ -46,7 +45,6 @@ Public Class JobTests
             End Sub)
     End Sub
 
-    ' J4
     <Fact>
     Public Sub Normalize()
         WithSession(
@@ -66,7 +64,6 @@ Public Class JobTests
             End Sub)
     End Sub
 
-    ' J5
     <Fact>
     Public Sub NormalizationRangeSettingsAndClears()
         WithSession(
@@ -99,7 +96,6 @@ Public Class JobTests
             End Sub)
     End Sub
 
-    ' J6
     <Fact>
     Public Sub MeasurementRange()
         WithSession(
@@ -114,7 +110,7 @@ Public Class JobTests
             End Sub)
     End Sub
 
-    ' J7, with the rule that the caller works in MHz while the server holds Hz.
+    ' Also covers the rule that the caller works in MHz while the server holds Hz.
     <Fact>
     Public Sub Resolution()
         WithSession(
@@ -141,7 +137,6 @@ Public Class JobTests
             End Sub)
     End Sub
 
-    ' J8
     <Fact>
     Public Sub MeasureLength()
         WithSession(
@@ -177,7 +172,6 @@ Public Class JobTests
             End Sub)
     End Sub
 
-    ' J9
     <Fact>
     Public Sub Sensitivity()
         WithSession(
@@ -195,7 +189,6 @@ Public Class JobTests
             End Sub)
     End Sub
 
-    ' J10
     <Fact>
     Public Sub InstrumentWideModes()
         WithSession(
@@ -209,7 +202,7 @@ Public Class JobTests
             End Sub)
     End Sub
 
-    ' J11, with the rule that a settling source refuses commands with 4006, Abort included.
+    ' Also covers the rule that a settling source refuses commands with 4006, Abort included.
     <Fact>
     Public Sub TunableLaserSourceAndItsSettling()
         WithSession(
@@ -237,7 +230,6 @@ Public Class JobTests
             End Sub)
     End Sub
 
-    ' J12
     <Fact>
     Public Sub ReadMeasurementResults()
         WithSession(
@@ -274,7 +266,6 @@ Public Class JobTests
             End Sub)
     End Sub
 
-    ' J13
     <Fact>
     Public Sub Files()
         WithSession(
@@ -294,7 +285,6 @@ Public Class JobTests
             End Sub)
     End Sub
 
-    ' J14
     <Fact>
     Public Sub PrintTheScreen()
         WithSession(
@@ -306,7 +296,7 @@ Public Class JobTests
             End Sub)
     End Sub
 
-    ' J15, with the rule that DefineTrace refuses graphs outside 0 to 3 before calling the server.
+    ' Also covers the rule that DefineTrace refuses graphs outside 0 to 3 before calling the server.
     <Fact>
     Public Sub Display()
         WithSession(
@@ -325,7 +315,6 @@ Public Class JobTests
             End Sub)
     End Sub
 
-    ' J16
     <Fact>
     Public Sub SystemPresetPortMonitorAndIdentity()
         WithSession(
@@ -352,7 +341,6 @@ Public Class JobTests
             End Sub)
     End Sub
 
-    ' J17
     <Fact>
     Public Sub StatusMessagesAndTheStatusLog()
         WithSession(
@@ -372,7 +360,6 @@ Public Class JobTests
             End Sub)
     End Sub
 
-    ' J18
     <Fact>
     Public Sub CurveFit()
         WithSession(
@@ -392,7 +379,6 @@ Public Class JobTests
             End Sub)
     End Sub
 
-    ' J19
     <Fact>
     Public Sub FactorySettings()
         WithSession(
